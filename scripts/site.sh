@@ -48,7 +48,7 @@ http {
 CONF
 setsid nginx -p "$run" -c "$run/nginx.conf" > "$run/nginx.log" 2>&1 < /dev/null &
 for i in $(seq 60); do
-  curl -s -o /dev/null http://127.0.0.1:8080/Scripts/jquery-1.10.2.min.js && exit 0
+  curl -sf -o /dev/null http://127.0.0.1:8080/Scripts/jquery-1.10.2.min.js && exit 0
   sleep 1
 done
 echo "the site did not answer on 127.0.0.1:8080; see run/" >&2

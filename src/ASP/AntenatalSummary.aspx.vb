@@ -9,6 +9,7 @@ Namespace ASP
     ''' </summary>
     Public Class emr_antenatalsummary_aspx
         Inherits Global.EMR_AntenatalSummary
+        Implements System.Web.SessionState.IRequiresSessionState
 
         ''' <summary>
         ''' These are set once for each application domain, by the first instance built. Every later

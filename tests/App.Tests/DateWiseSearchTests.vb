@@ -26,30 +26,28 @@ Public Class DateWiseSearchTests
         Return DateWiseSearch(ptNo, doCode, If(fromDate, Text(Day(60))), Text(Day(0)), type, showAntenatalCard)
     End Function
 
-    <Fact>
-    Public Sub Summary_ShowsEachVisitInTheRange_LatestFirst()
+    ''' <summary>Both visits in range show, latest first, with the parts given; the one outside does not.</summary>
+    Private Sub AssertShowsTheVisitsInRange(ByVal showAntenatalCard As String, ByVal ParamArray parts() As String)
         AddThreeVisits()
-        Dim html As String = Search("N")
-        Assert.True(html.IndexOf(Text(Day(5))) < html.IndexOf(Text(Day(20))))
+        Dim html As String = Search(showAntenatalCard)
+        Assert.InRange(html.IndexOf(Text(Day(5))), 0, html.IndexOf(Text(Day(20))) - 1)
         Assert.DoesNotContain(Text(Day(200)), html)
-        For Each part As String In {"<h4>Diagnosis</h4>", "Diagnosis5", "Previous Pregnancies", "Delivery20", "Antenatal Courses", "Course5",
-                                    "Antenatal Notes", ": " & Text(Day(150)), "Gest.age(D)", "Liquor status", "Signature"}
+        Assert.DoesNotContain("Course200", html)
+        For Each part As String In parts
             Assert.Contains(part, html)
         Next
-        Assert.DoesNotContain("Course200", html)
+    End Sub
+
+    <Fact>
+    Public Sub Summary_ShowsEachVisitInTheRange_LatestFirst()
+        AssertShowsTheVisitsInRange("N", "<h4>Diagnosis</h4>", "Diagnosis5", "Previous Pregnancies", "Delivery20", "Antenatal Courses", "Course5",
+                                    "Antenatal Notes", ": " & Text(Day(150)), "Gest.age(D)", "Liquor status", "Signature")
     End Sub
 
     <Fact>
     Public Sub Card_ShowsEachVisitInTheRange_LatestFirst()
-        AddThreeVisits()
-        Dim html As String = Search("Y")
-        Assert.True(html.IndexOf(Text(Day(5))) < html.IndexOf(Text(Day(20))))
-        Assert.DoesNotContain(Text(Day(200)), html)
-        For Each part As String In {"Husband5", "Husband20", "Blood Group</td>" & Environment.NewLine & "<td>: B+ve", "PAST OBSTETRIC HISTORY", "Scan5",
-                                    "PAST MEDICAL/SURGICAL HISTORY", "Asthma20", "Obstetrics Remarks", "Hb5", "Review20", "Antenatal Courses", "Course5"}
-            Assert.Contains(part, html)
-        Next
-        Assert.DoesNotContain("Husband200", html)
+        AssertShowsTheVisitsInRange("Y", "Husband5", "Husband20", "Blood Group</td>" & Environment.NewLine & "<td>: B+ve", "PAST OBSTETRIC HISTORY",
+                                    "Scan5", "PAST MEDICAL/SURGICAL HISTORY", "Asthma20", "Obstetrics Remarks", "Hb5", "Review20", "Antenatal Courses", "Course20")
     End Sub
 
     <Fact>

@@ -75,6 +75,19 @@ Public Module Site
             "DELETE FROM blood_groups WHERE bgc_code LIKE @p0", pattern)
     End Sub
 
+    ''' <summary>Opens the page with that query, signed in through the sign-in address or not.</summary>
+    Public Function OpenPage(ByVal query As String, Optional ByVal signedIn As Boolean = True) As HttpResponseMessage
+        Dim client As New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False, .CookieContainer = New CookieContainer()}) With {
+            .BaseAddress = New Uri("http://127.0.0.1:8080/")}
+        If signedIn Then client.PostAsync("Login.aspx", New FormUrlEncodedContent({New KeyValuePair(Of String, String)("UserName", "nurse")})).Result.Dispose()
+        Return client.GetAsync("EMR/AntenatalSummary.aspx?" & query).Result
+    End Function
+
+    Public Function Html(ByVal response As HttpResponseMessage) As String
+        Assert.Equal(HttpStatusCode.OK, response.StatusCode)
+        Return response.Content.ReadAsStringAsync().Result
+    End Function
+
     ''' <summary>Calls the page method DateWiseSearch as the page's script does; Nothing for a null answer.</summary>
     Public Function DateWiseSearch(ByVal ptNo As String, ByVal doCode As String, ByVal fromDate As String, ByVal toDate As String,
                                    ByVal type As String, ByVal showAntenatalCard As String) As String
