@@ -66,8 +66,8 @@ Partial Public Class EMR_AntenatalSummary
                      & " </td>"
 
                     drDrInfo = objDoctorBLL.GetDoctorInfoList(dtOpVisitDates.Rows(i_Row)("DO_CODE"), "")
-                    sbVisitDatesTable &= "<td>" & drDrInfo.Rows(0)("SalutAlias") & " " & drDrInfo.Rows(0)("Doc_Name") _
-                        & "<input type='hidden' id='hdnDocCode' value='" & dtOpVisitDates.Rows(i_Row)("DO_CODE") & "' />" _
+                    sbVisitDatesTable &= "<td>" & HttpUtility.HtmlEncode(drDrInfo.Rows(0)("SalutAlias")) & " " & HttpUtility.HtmlEncode(drDrInfo.Rows(0)("Doc_Name")) _
+                        & "<input type='hidden' id='hdnDocCode' value='" & HttpUtility.HtmlEncode(dtOpVisitDates.Rows(i_Row)("DO_CODE")) & "' />" _
                         & " </td>"
 
                     sbVisitDatesTable &= "</tr>"
@@ -167,7 +167,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             If Not IsDBNull(drAntenatalNotes("ANC_HUSNAME")) Then
                                 sbPageHTML.AppendLine("<td  colspan='2'  style='width:18%;'>Husband's Name</td>")
-                                sbPageHTML.AppendLine("<td  colspan='2' style='width:14%;'>: " & drAntenatalNotes("ANC_HUSNAME") & "</td>")
+                                sbPageHTML.AppendLine("<td  colspan='2' style='width:14%;'>: " & HttpUtility.HtmlEncode(drAntenatalNotes("ANC_HUSNAME")) & "</td>")
                             Else
                                 sbPageHTML.AppendLine("<td  colspan='2' style='width:18%;'>Husband's Name</td>")
                                 sbPageHTML.AppendLine("<td  colspan='2' style='width:14%;'>:</td>")
@@ -177,7 +177,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             If Not IsDBNull(drAntenatalNotes("ANC_MATURITY")) Then
                                 sbPageHTML.AppendLine("<td style='width:18%;'>ML</td>")
-                                sbPageHTML.AppendLine("<td  style='width:14%;'>: " & drAntenatalNotes("ANC_MATURITY") & "</td>")
+                                sbPageHTML.AppendLine("<td  style='width:14%;'>: " & HttpUtility.HtmlEncode(drAntenatalNotes("ANC_MATURITY")) & "</td>")
                             Else
                                 sbPageHTML.AppendLine("<td style='width:18%;'>ML</td>")
                                 sbPageHTML.AppendLine("<td  style='width:14%;'>:</td>")
@@ -185,7 +185,7 @@ Partial Public Class EMR_AntenatalSummary
 
                             If Not IsDBNull(drAntenatalNotes("MENSTRUAL")) Then
                                 sbPageHTML.AppendLine("<td  style='width:16%;'>Past.MC</td>")
-                                sbPageHTML.AppendLine("<td>: " & drAntenatalNotes("MENSTRUAL") & "</td>")
+                                sbPageHTML.AppendLine("<td>: " & HttpUtility.HtmlEncode(drAntenatalNotes("MENSTRUAL")) & "</td>")
                             Else
                                 sbPageHTML.AppendLine("<td  style='width:16%;'>Past.MC</td>")
                                 sbPageHTML.AppendLine("<td>:</td>")
@@ -196,7 +196,7 @@ Partial Public Class EMR_AntenatalSummary
 
                             If Not IsDBNull(drAntenatalNotes("AND_PHYEXAMDATE")) Then
                                 sbPageHTML.AppendLine("<td>UPT</td>")
-                                sbPageHTML.AppendLine("<td>: " & If(Not IsNothing(drAntenatalNotes("AND_PHYEXAMDATE")), objGen.GetDateString(drAntenatalNotes("AND_PHYEXAMDATE"), "dd/MM/yyyy"), drAntenatalNotes("AND_PHYEXAMDATE")) & "</td>")
+                                sbPageHTML.AppendLine("<td>: " & HttpUtility.HtmlEncode(If(Not IsNothing(drAntenatalNotes("AND_PHYEXAMDATE")), objGen.GetDateString(drAntenatalNotes("AND_PHYEXAMDATE"), "dd/MM/yyyy"), drAntenatalNotes("AND_PHYEXAMDATE"))) & "</td>")
                             Else
                                 sbPageHTML.AppendLine("<td>UPT</td>")
                                 sbPageHTML.AppendLine("<td>:</td>")
@@ -256,7 +256,7 @@ Partial Public Class EMR_AntenatalSummary
 
                                 sbPageHTML.AppendLine("<td>Blood Group</td>")
                                 If dtBlood.Rows.Count > 0 Then
-                                    sbPageHTML.AppendLine("<td>: " & If(Not IsDBNull(dtBlood.Rows(0)("BGC_Alias").ToString), dtBlood.Rows(0)("BGC_Alias").ToString, "") & "</td>")
+                                    sbPageHTML.AppendLine("<td>: " & HttpUtility.HtmlEncode(If(Not IsDBNull(dtBlood.Rows(0)("BGC_Alias").ToString), dtBlood.Rows(0)("BGC_Alias").ToString, "")) & "</td>")
                                 End If
 
                             Else
@@ -266,7 +266,7 @@ Partial Public Class EMR_AntenatalSummary
                             If Not IsDBNull(drAntenatalNotes("ANC_ICT")) Then
 
                                 sbPageHTML.AppendLine("<td  style='width:16%;'>ICT</td>")
-                                sbPageHTML.AppendLine("<td>: " & drAntenatalNotes("ANC_ICT") & "</td>")
+                                sbPageHTML.AppendLine("<td>: " & HttpUtility.HtmlEncode(drAntenatalNotes("ANC_ICT")) & "</td>")
                             Else
                                 sbPageHTML.AppendLine("<td  style='width:16%;'>ICT</td>")
                                 sbPageHTML.AppendLine("<td>:</td>")
@@ -280,7 +280,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             If Not IsDBNull(drAntenatalNotes("ANC_MARITALHIST")) Then
                                 sbPageHTML.AppendLine("<td style='width:18%;'>Maternal</td>")
-                                sbPageHTML.AppendLine("<td  style='width:14%;'>: " & drAntenatalNotes("ANC_MARITALHIST") & "</td>")
+                                sbPageHTML.AppendLine("<td  style='width:14%;'>: " & HttpUtility.HtmlEncode(drAntenatalNotes("ANC_MARITALHIST")) & "</td>")
                             Else
                                 sbPageHTML.AppendLine("<td style='width:18%;'>Maternal</td>")
                                 sbPageHTML.AppendLine("<td  style='width:14%;'>:</td>")
@@ -288,7 +288,7 @@ Partial Public Class EMR_AntenatalSummary
 
                             If Not IsDBNull(drAntenatalNotes("US_FL")) Then
                                 sbPageHTML.AppendLine("<td  style='width:16%;'>Foetal</td>")
-                                sbPageHTML.AppendLine("<td>: " & drAntenatalNotes("US_FL") & "</td>")
+                                sbPageHTML.AppendLine("<td>: " & HttpUtility.HtmlEncode(drAntenatalNotes("US_FL")) & "</td>")
 
                             Else
                                 sbPageHTML.AppendLine("<td  style='width:16%;'>Foetal</td>")
@@ -316,32 +316,32 @@ Partial Public Class EMR_AntenatalSummary
                                     If Not IsDBNull(drAntenatalNotes1("ANC_USG1")) Then
                                         sbPageHTML.AppendLine("<tr>")
                                         sbPageHTML.AppendLine("<td style='width:15%;'>First</td>")
-                                        sbPageHTML.AppendLine("<td style='width:85%;'>" & drAntenatalNotes1("ANC_USG1") & "</td>")
+                                        sbPageHTML.AppendLine("<td style='width:85%;'>" & HttpUtility.HtmlEncode(drAntenatalNotes1("ANC_USG1")) & "</td>")
                                         sbPageHTML.AppendLine("</tr>")
                                     End If
                                     If Not IsDBNull(drAntenatalNotes1("ANC_USG2")) Then
                                         sbPageHTML.AppendLine("<tr>")
                                         sbPageHTML.AppendLine("<td>Second</td>")
-                                        sbPageHTML.AppendLine("<td>" & drAntenatalNotes1("ANC_USG2") & "</td>")
+                                        sbPageHTML.AppendLine("<td>" & HttpUtility.HtmlEncode(drAntenatalNotes1("ANC_USG2")) & "</td>")
                                         sbPageHTML.AppendLine("</tr>")
                                     End If
                                     If Not IsDBNull(drAntenatalNotes1("ANC_USG3")) Then
                                         sbPageHTML.AppendLine("<tr>")
                                         sbPageHTML.AppendLine("<td>Third</td>")
-                                        sbPageHTML.AppendLine("<td>" & drAntenatalNotes1("ANC_USG3") & "</td>")
+                                        sbPageHTML.AppendLine("<td>" & HttpUtility.HtmlEncode(drAntenatalNotes1("ANC_USG3")) & "</td>")
                                         sbPageHTML.AppendLine("</tr>")
                                     End If
 
                                     If Not IsDBNull(drAntenatalNotes1("ANC_USG4")) Then
                                         sbPageHTML.AppendLine("<tr>")
                                         sbPageHTML.AppendLine("<td>Fourth</td>")
-                                        sbPageHTML.AppendLine("<td>" & drAntenatalNotes1("ANC_USG4") & "</td>")
+                                        sbPageHTML.AppendLine("<td>" & HttpUtility.HtmlEncode(drAntenatalNotes1("ANC_USG4")) & "</td>")
                                         sbPageHTML.AppendLine("</tr>")
                                     End If
                                     If Not IsDBNull(drAntenatalNotes1("ANC_USG5")) Then
                                         sbPageHTML.AppendLine("<tr>")
                                         sbPageHTML.AppendLine("<td>Fifth</td>")
-                                        sbPageHTML.AppendLine("<td>" & drAntenatalNotes1("ANC_USG5") & "</td>")
+                                        sbPageHTML.AppendLine("<td>" & HttpUtility.HtmlEncode(drAntenatalNotes1("ANC_USG5")) & "</td>")
                                         sbPageHTML.AppendLine("</tr>")
                                     End If
                                     sbPageHTML.AppendLine("</table>")
@@ -367,32 +367,32 @@ Partial Public Class EMR_AntenatalSummary
                                     If Not IsDBNull(drAntenatalNotesPast("ANC_MEDICALHIST")) Then
                                         sbPageHTML.AppendLine("<tr>")
                                         sbPageHTML.AppendLine("<td style='width:15%;'>Medical</td>")
-                                        sbPageHTML.AppendLine("<td style='width:85%;'>" & drAntenatalNotesPast("ANC_MEDICALHIST") & "</td>")
+                                        sbPageHTML.AppendLine("<td style='width:85%;'>" & HttpUtility.HtmlEncode(drAntenatalNotesPast("ANC_MEDICALHIST")) & "</td>")
                                         sbPageHTML.AppendLine("</tr>")
                                     End If
                                     If Not IsDBNull(drAntenatalNotesPast("ANC_PASTSURGICAL")) Then
                                         sbPageHTML.AppendLine("<tr>")
                                         sbPageHTML.AppendLine("<td>Surgical</td>")
-                                        sbPageHTML.AppendLine("<td>" & drAntenatalNotesPast("ANC_PASTSURGICAL") & "</td>")
+                                        sbPageHTML.AppendLine("<td>" & HttpUtility.HtmlEncode(drAntenatalNotesPast("ANC_PASTSURGICAL")) & "</td>")
                                         sbPageHTML.AppendLine("</tr>")
                                     End If
                                     If Not IsDBNull(drAntenatalNotesPast("ANC_ALLERGIES")) Then
                                         sbPageHTML.AppendLine("<tr>")
                                         sbPageHTML.AppendLine("<td>Allergy</td>")
-                                        sbPageHTML.AppendLine("<td>" & drAntenatalNotesPast("ANC_ALLERGIES") & "</td>")
+                                        sbPageHTML.AppendLine("<td>" & HttpUtility.HtmlEncode(drAntenatalNotesPast("ANC_ALLERGIES")) & "</td>")
                                         sbPageHTML.AppendLine("</tr>")
                                     End If
 
                                     If Not IsDBNull(drAntenatalNotesPast("ANC_OTHERS")) Then
                                         sbPageHTML.AppendLine("<tr>")
                                         sbPageHTML.AppendLine("<td>Others</td>")
-                                        sbPageHTML.AppendLine("<td>" & drAntenatalNotesPast("ANC_OTHERS") & "</td>")
+                                        sbPageHTML.AppendLine("<td>" & HttpUtility.HtmlEncode(drAntenatalNotesPast("ANC_OTHERS")) & "</td>")
                                         sbPageHTML.AppendLine("</tr>")
                                     End If
                                     If Not IsDBNull(drAntenatalNotesPast("DA_ANTENOTES")) Then
                                         sbPageHTML.AppendLine("<tr>")
                                         sbPageHTML.AppendLine("<td>ANC</td>")
-                                        sbPageHTML.AppendLine("<td>" & drAntenatalNotesPast("DA_ANTENOTES") & "</td>")
+                                        sbPageHTML.AppendLine("<td>" & HttpUtility.HtmlEncode(drAntenatalNotesPast("DA_ANTENOTES")) & "</td>")
                                         sbPageHTML.AppendLine("</tr>")
                                     End If
                                     sbPageHTML.AppendLine("</table>")
@@ -437,17 +437,17 @@ Partial Public Class EMR_AntenatalSummary
                                         sbPageHTML.AppendLine("<tr>")
                                         sloc = sloc + 1
                                         sbPageHTML.AppendLine("<td class='TableData'>" & sloc & "</td>")
-                                        sbPageHTML.AppendLine("<td class='TableData'>" & drObst("ORD_Date").ToString & "</td>")
-                                        sbPageHTML.AppendLine("<td class='TableData'>" & drObst("ORC_HAEMOGLOBIN").ToString & "</td>")
-                                        sbPageHTML.AppendLine("<td class='TableData'>" & drObst("ORC_PLATELET").ToString & "</td>")
-                                        sbPageHTML.AppendLine("<td class='TableData'>" & drObst("ORC_BT").ToString & "</td>")
-                                        sbPageHTML.AppendLine("<td class='TableData'>" & drObst("ORC_CT").ToString & "</td>")
-                                        sbPageHTML.AppendLine("<td class='TableData'>" & drObst("ORC_HBSAG").ToString & "</td>")
-                                        sbPageHTML.AppendLine("<td class='TableData'>" & drObst("ORC_VRDL").ToString & "</td>")
-                                        sbPageHTML.AppendLine("<td class='TableData'>" & drObst("ORC_HIV").ToString & "</td>")
-                                        sbPageHTML.AppendLine("<td class='TableData'>" & drObst("ORC_TSH").ToString & "</td>")
-                                        sbPageHTML.AppendLine("<td class='TableData'>" & drObst("ORC_GTT").ToString & "</td>")
-                                        sbPageHTML.AppendLine("<td class='TableData'>" & drObst("ORC_RBS").ToString & "</td>")
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drObst("ORD_Date").ToString) & "</td>")
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drObst("ORC_HAEMOGLOBIN").ToString) & "</td>")
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drObst("ORC_PLATELET").ToString) & "</td>")
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drObst("ORC_BT").ToString) & "</td>")
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drObst("ORC_CT").ToString) & "</td>")
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drObst("ORC_HBSAG").ToString) & "</td>")
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drObst("ORC_VRDL").ToString) & "</td>")
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drObst("ORC_HIV").ToString) & "</td>")
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drObst("ORC_TSH").ToString) & "</td>")
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drObst("ORC_GTT").ToString) & "</td>")
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drObst("ORC_RBS").ToString) & "</td>")
                                         sbPageHTML.AppendLine("</tr>")
                                     Next
                                     sbPageHTML.AppendLine("</table>")
@@ -456,7 +456,7 @@ Partial Public Class EMR_AntenatalSummary
                                 sbPageHTML.AppendLine("<table id='tblantinvgst' class='TableData  TableDataHover CommonTable' cellspacing='0' cellpadding='5' style='width:100%;'>")
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td style='width:15%;'>Remarks :</td>")
-                                sbPageHTML.AppendLine("<td style='width:85%;'>" & drAntenatalNotesRemarks("ANC_REVIEW").ToString & "</td>")
+                                sbPageHTML.AppendLine("<td style='width:85%;'>" & HttpUtility.HtmlEncode(drAntenatalNotesRemarks("ANC_REVIEW").ToString) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
 
 
@@ -496,18 +496,18 @@ Partial Public Class EMR_AntenatalSummary
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td class='TableData'>" & drCourse("AC_SLNO") & "</td>")
 
-                                    sbPageHTML.AppendLine("<td class='TableData'>" & drCourse("AC_DATE") & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drCourse("AC_DATE")) & "</td>")
 
                                     sbPageHTML.AppendLine("<td class='TableData'>" & IIf(Val(drCourse("AC_WEIGHT")) = 0, "", drCourse("AC_WEIGHT")) & "</td>")
 
-                                    sbPageHTML.AppendLine("<td class='TableData'>" & IIf(IsDBNull(drCourse("AC_BP")), "", drCourse("AC_BP")) & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(IIf(IsDBNull(drCourse("AC_BP")), "", drCourse("AC_BP"))) & "</td>")
 
-                                    sbPageHTML.AppendLine("<td class='TableData' style='text-align:center;'>" & drCourse("ACC_UT") & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData' style='text-align:center;'>" & HttpUtility.HtmlEncode(drCourse("ACC_UT")) & "</td>")
 
-                                    sbPageHTML.AppendLine("<td class='TableData'>" & IIf(IsDBNull(drCourse("AC_PRESENTN")), "", drCourse("AC_PRESENTN")) & "</td>")
-                                    sbPageHTML.AppendLine("<td class='TableData'>" & IIf(IsDBNull(drCourse("AC_FH")), "", drCourse("AC_FH")) & "</td>")
-                                    sbPageHTML.AppendLine("<td class='TableData' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>" & drCourse("AC_COMM") & "</td>")
-                                    sbPageHTML.AppendLine("<td class='TableData' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>" & drCourse("ACC_COMPLAINTS").ToString & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(IIf(IsDBNull(drCourse("AC_PRESENTN")), "", drCourse("AC_PRESENTN"))) & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(IIf(IsDBNull(drCourse("AC_FH")), "", drCourse("AC_FH"))) & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>" & HttpUtility.HtmlEncode(drCourse("AC_COMM")) & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>" & HttpUtility.HtmlEncode(drCourse("ACC_COMPLAINTS").ToString) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 Next
 
@@ -547,7 +547,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<td>")
                             sbPageHTML.AppendLine("<div class='TSDashBoard ThirtyPerW LGBorder  W98' style='box-sizing: border-box;'>")
                             sbPageHTML.AppendLine("<h4>Diagnosis</h4>")
-                            sbPageHTML.AppendLine("<div class='' style='margin-bottom: 0px;white-space:pre-wrap;word-break:break-word;padding:8px;'>" & objOpConsultDTO.OtherDiagnosis & "")
+                            sbPageHTML.AppendLine("<div class='' style='margin-bottom: 0px;white-space:pre-wrap;word-break:break-word;padding:8px;'>" & HttpUtility.HtmlEncode(objOpConsultDTO.OtherDiagnosis) & "")
                             sbPageHTML.AppendLine("</div>")
                             sbPageHTML.AppendLine("</div>")
                             sbPageHTML.AppendLine("</td>")
@@ -589,17 +589,19 @@ Partial Public Class EMR_AntenatalSummary
                                         sbPageHTML.AppendLine("<td class='TableData'>Female</td>")
                                     ElseIf drAntenatal("PP_GENDER") = "M" Then
                                         sbPageHTML.AppendLine("<td class='TableData'>Male</td>")
+                                    Else
+                                        sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drAntenatal("PP_GENDER")) & "</td>")
                                     End If
                                 Else
                                     sbPageHTML.AppendLine("<td class='TableData'></td>")
                                 End If
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drAntenatal("PP_GESTAGE") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drAntenatal("PP_BIRTHWT") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drAntenatal("PP_DELTYPE") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drAntenatal("PP_BIRTHPLACE") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drAntenatal("PP_DURATION") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drAntenatal("PPC_CURRSTATUS") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>" & drAntenatal("PP_COMMENTS") & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drAntenatal("PP_GESTAGE")) & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drAntenatal("PP_BIRTHWT")) & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drAntenatal("PP_DELTYPE")) & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drAntenatal("PP_BIRTHPLACE")) & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drAntenatal("PP_DURATION")) & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drAntenatal("PPC_CURRSTATUS")) & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>" & HttpUtility.HtmlEncode(drAntenatal("PP_COMMENTS")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
 
                                 i_Sno = i_Sno + 1
@@ -665,39 +667,39 @@ Partial Public Class EMR_AntenatalSummary
                                 sbPageHTML.AppendLine("<tr>")
 
                                 sbPageHTML.AppendLine("<td class='TableData'>" & drKey("AC_SLNO") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drKey("AC_DATE") & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drKey("AC_DATE")) & "</td>")
                                 sbPageHTML.AppendLine("<td class='TableData'>" & IIf(Val(drKey("AC_WEIGHT").ToString) = 0, "", drKey("AC_WEIGHT")) & "</td>")
 
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drKey("AC_BP") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData' style='text-align:center;'>" & drKey("AC_GESTAGEU") & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drKey("AC_BP")) & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData' style='text-align:center;'>" & HttpUtility.HtmlEncode(drKey("AC_GESTAGEU")) & "</td>")
 
                                 If Type <> Nothing AndAlso Type = "HIDECOLUMNS" Then
                                     ' Do nothing..
                                 Else
-                                    sbPageHTML.AppendLine("<td class='TableData' style='text-align:center;'>" & drKey("AC_GESTAGE") & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData' style='text-align:center;'>" & HttpUtility.HtmlEncode(drKey("AC_GESTAGE")) & "</td>")
                                 End If
 
 
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drKey("AC_FUNDALHT") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drKey("AC_URINESUG") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drKey("AC_HB") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drKey("AC_PRESENTN") & "</td>")
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drKey("AC_FH") & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drKey("AC_FUNDALHT")) & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drKey("AC_URINESUG")) & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drKey("AC_HB")) & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drKey("AC_PRESENTN")) & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drKey("AC_FH")) & "</td>")
                                 If Type <> Nothing AndAlso Type = "HIDECOLUMNS" Then
                                     ' Do nothing..
                                 Else
-                                    sbPageHTML.AppendLine("<td class='TableData'>" & drKey("ACC_LIQUORSTATE") & "</td>")
-                                    sbPageHTML.AppendLine("<td class='TableData'>" & drKey("AC_ODEMAFT") & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drKey("ACC_LIQUORSTATE")) & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drKey("AC_ODEMAFT")) & "</td>")
                                 End If
 
-                                sbPageHTML.AppendLine("<td class='TableData'>" & drKey("AND_RETVISIT") & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drKey("AND_RETVISIT")) & "</td>")
                                 If Type <> Nothing AndAlso Type = "HIDECOLUMNS" Then
                                     ' Do nothing..
                                 Else
-                                    sbPageHTML.AppendLine("<td class='TableData' style='text-align:center;'>" & drKey("AC_SIGN") & "</td>")
-                                    sbPageHTML.AppendLine("<td class='TableData'>" & drKey("AC_HRISK") & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData' style='text-align:center;'>" & HttpUtility.HtmlEncode(drKey("AC_SIGN")) & "</td>")
+                                    sbPageHTML.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(drKey("AC_HRISK")) & "</td>")
                                 End If
-                                sbPageHTML.AppendLine("<td class='TableData' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>" & drKey("AC_COMM") & "</td>")
+                                sbPageHTML.AppendLine("<td class='TableData' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>" & HttpUtility.HtmlEncode(drKey("AC_COMM")) & "</td>")
 
 
                                 sbPageHTML.AppendLine("</tr>")
@@ -745,16 +747,16 @@ Partial Public Class EMR_AntenatalSummary
 
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Menarche Year</td>")
-                            sbPageHTML.AppendLine("<td>: " & drKey("ANN_MENARCH") & "</td>")
+                            sbPageHTML.AppendLine("<td>: " & HttpUtility.HtmlEncode(drKey("ANN_MENARCH")) & "</td>")
 
                             sbPageHTML.AppendLine("<td>Marital Year</td>")
-                            sbPageHTML.AppendLine("<td>: " & drKey("ANN_MARITAL") & "</td>")
+                            sbPageHTML.AppendLine("<td>: " & HttpUtility.HtmlEncode(drKey("ANN_MARITAL")) & "</td>")
                             sbPageHTML.AppendLine("</tr>")
 
                             If Not IsDBNull(drKey("LMP_CYCLE")) Then
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td>Previous cycles</td>")
-                                sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("LMP_CYCLE") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("LMP_CYCLE")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             End If
 
@@ -818,58 +820,58 @@ Partial Public Class EMR_AntenatalSummary
                             If Not IsDBNull(drKey("ANC_MEDICALHIST")) Then
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td>Medical History</td>")
-                                sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("ANC_MEDICALHIST") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("ANC_MEDICALHIST")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             End If
 
                             If Not IsDBNull(drKey("ANC_AANEMIA")) Then
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td>Aanemia</td>")
-                                sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("ANC_AANEMIA") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("ANC_AANEMIA")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             End If
 
                             If Not IsDBNull(drKey("ANC_UTI")) Then
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td>UTI</td>")
-                                sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("ANC_UTI") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("ANC_UTI")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             End If
 
                             If Not IsDBNull(drKey("ANC_TORCHINFEC")) Then
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td>Torch Infections</td>")
-                                sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("ANC_TORCHINFEC") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("ANC_TORCHINFEC")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             End If
                             If Not IsDBNull(drKey("ANC_OTHERS")) Then
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td>Others</td>")
-                                sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("ANC_OTHERS") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("ANC_OTHERS")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             End If
                             If Not IsDBNull(drKey("MICTURITION")) Then
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td>Micturition</td>")
-                                sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("MICTURITION") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("MICTURITION")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             End If
                             If Not IsDBNull(drKey("bowels")) Then
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td>bowels</td>")
-                                sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("bowels") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("bowels")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             End If
                             If Not IsDBNull(drKey("FLOW")) Then
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td>Flow</td>")
-                                sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("FLOW") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("FLOW")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             End If
                             If Not IsDBNull(drKey("DYMENO")) Then
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td>Dymenorhoea</td>")
-                                sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DYMENO") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DYMENO")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             End If
 
@@ -914,13 +916,13 @@ Partial Public Class EMR_AntenatalSummary
                             If Not IsDBNull(drKey("AND_PHYEXAMDATE")) Then
                                 sbPageHTML.AppendLine("<tr>")
                                 sbPageHTML.AppendLine("<td>Physical Examination Date</td>")
-                                sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("AND_PHYEXAMDATE") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("AND_PHYEXAMDATE")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             End If
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>head/Neck/Thyroid</td>")
                             If Not IsDBNull(drKey("PE_HEAD")) AndAlso drKey("PE_HEAD") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & ":" & drKey("PE_HEAD_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & ":" & HttpUtility.HtmlEncode(drKey("PE_HEAD_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -930,7 +932,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>ENT</td>")
                             If Not IsDBNull(drKey("PE_ENT")) AndAlso drKey("PE_ENT") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & " :" & drKey("PE_ENT_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & " :" & HttpUtility.HtmlEncode(drKey("PE_ENT_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -940,7 +942,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Teeth</td>")
                             If Not IsDBNull(drKey("PE_TEETH")) AndAlso drKey("PE_TEETH") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & ":" & drKey("PE_TEETH_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & ":" & HttpUtility.HtmlEncode(drKey("PE_TEETH_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -950,7 +952,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Breast/Nipple</td>")
                             If Not IsDBNull(drKey("PE_BREAST")) AndAlso drKey("PE_BREAST") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & ": " & drKey("PE_BREAST_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & ": " & HttpUtility.HtmlEncode(drKey("PE_BREAST_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -961,7 +963,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Respiratory System</td>")
                             If Not IsDBNull(drKey("PE_RESP")) AndAlso drKey("PE_RESP") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & ":" & drKey("PE_RESP_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & ":" & HttpUtility.HtmlEncode(drKey("PE_RESP_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -971,7 +973,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Abdomen</td>")
                             If Not IsDBNull(drKey("PE_ABDOMEN")) AndAlso drKey("PE_ABDOMEN") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & ": " & drKey("PE_ABDOMEN_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & ": " & HttpUtility.HtmlEncode(drKey("PE_ABDOMEN_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -981,7 +983,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Cytology</td>")
                             If Not IsDBNull(drKey("PE_CYTOLOGY")) AndAlso drKey("PE_CYTOLOGY") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & " :" & drKey("PE_CYTOLOGY_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & " :" & HttpUtility.HtmlEncode(drKey("PE_CYTOLOGY_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -991,7 +993,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Neurology</td>")
                             If Not IsDBNull(drKey("PE_NEURO")) AndAlso drKey("PE_NEURO") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & ": " & drKey("PE_NEURO_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & ": " & HttpUtility.HtmlEncode(drKey("PE_NEURO_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -1001,7 +1003,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Heart/Vascular</td>")
                             If Not IsDBNull(drKey("PE_HEART")) AndAlso drKey("PE_HEART") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & " :" & drKey("PE_HEART_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & " :" & HttpUtility.HtmlEncode(drKey("PE_HEART_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -1015,7 +1017,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Vulva</td>")
                             If Not IsDBNull(drKey("PE_PELVIS")) AndAlso drKey("PE_PELVIS") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & ": " & drKey("PE_PELVIS_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & ": " & HttpUtility.HtmlEncode(drKey("PE_PELVIS_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -1024,7 +1026,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Vagina</td>")
                             If Not IsDBNull(drKey("PE_VAGINA")) AndAlso drKey("PE_VAGINA") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & " :" & drKey("PE_VAGINA_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & " :" & HttpUtility.HtmlEncode(drKey("PE_VAGINA_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -1033,7 +1035,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Fornices</td>")
                             If Not IsDBNull(drKey("PE_FORNICES")) AndAlso drKey("PE_FORNICES") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & ": " & drKey("PE_FORNICES_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & ": " & HttpUtility.HtmlEncode(drKey("PE_FORNICES_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -1042,7 +1044,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Uterus</td>")
                             If Not IsDBNull(drKey("PE_UTERUS")) AndAlso drKey("PE_UTERUS") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & " :" & drKey("PE_UTERUS_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & " :" & HttpUtility.HtmlEncode(drKey("PE_UTERUS_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -1052,7 +1054,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Cervix</td>")
                             If Not IsDBNull(drKey("PE_CERVIX")) AndAlso drKey("PE_CERVIX") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & ":" & drKey("PE_CERVIX_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & ":" & HttpUtility.HtmlEncode(drKey("PE_CERVIX_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -1062,7 +1064,7 @@ Partial Public Class EMR_AntenatalSummary
                             sbPageHTML.AppendLine("<tr>")
                             sbPageHTML.AppendLine("<td>Adnexa</td>")
                             If Not IsDBNull(drKey("PE_ADNEXA")) AndAlso drKey("PE_ADNEXA") = "Y" Then
-                                sbPageHTML.AppendLine("<td colspan='3'>" & ":" & drKey("PE_ADNEXA_REM") & "</td>")
+                                sbPageHTML.AppendLine("<td colspan='3'>" & ":" & HttpUtility.HtmlEncode(drKey("PE_ADNEXA_REM")) & "</td>")
                                 sbPageHTML.AppendLine("</tr>")
                             Else
                                 sbPageHTML.AppendLine("<td colspan='3'>" + ":Normal" + "</td>")
@@ -1102,142 +1104,142 @@ Partial Public Class EMR_AntenatalSummary
                                 If Not IsDBNull(drKey("US_DATE")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Ultra Sound Date</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_DATE") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_DATE")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
 
                                 If Not IsDBNull(drKey("US_GESTAGE")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Gest age</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_GESTAGE") & " " & drKey("US_AGEDURATION") & " " & drKey("US_GESTAGEDAYS") & " Days</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_GESTAGE")) & " " & HttpUtility.HtmlEncode(drKey("US_AGEDURATION")) & " " & HttpUtility.HtmlEncode(drKey("US_GESTAGEDAYS")) & " Days</td>")
                                     sbPageHTML.AppendLine("</tr>")
 
                                 End If
                                 If Not IsDBNull(drKey("US_AMNOFLUID")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Amnotic fluid</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_AMNOFLUID") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_AMNOFLUID")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_PRESENTATION")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Presentations</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_PRESENTATION") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_PRESENTATION")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("ANC_MATURITY")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Maturity</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("ANC_MATURITY") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("ANC_MATURITY")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_PLASANTA")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Placenta</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_PLASANTA") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_PLASANTA")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_BPD")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>BPD</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_BPD") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_BPD")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_FL")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>FL</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_FL") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_FL")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_AC")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>AC</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_AC") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_AC")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
 
                                 If Not IsDBNull(drKey("US_EFW")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>EFW</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_EFW") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_EFW")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_CRL")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>CRL</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_CRL") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_CRL")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_PL")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>PL</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_PL") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_PL")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_GS")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>GS</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_GS") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_GS")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_YS")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>YS</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_YS") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_YS")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_NT")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>NT</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_NT") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_NT")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_HC")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>HC</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_HC") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_HC")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_AFI")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>AFI</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_AFI") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_AFI")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_FH")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>FH</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("US_FH") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("US_FH")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("ANC_DOPPLER")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Doppler</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("ANC_DOPPLER") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("ANC_DOPPLER")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("ANC_RATIO")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Ratio's</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("ANC_RATIO") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("ANC_RATIO")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("ANC_ECTOPIC")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Ectopic</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("ANC_ECTOPIC") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("ANC_ECTOPIC")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_COMMENTS")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Comments</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>: " & drKey("US_COMMENTS") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>: " & HttpUtility.HtmlEncode(drKey("US_COMMENTS")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("US_GENDER")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Gender Description</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>: " & drKey("US_GENDER") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>: " & HttpUtility.HtmlEncode(drKey("US_GENDER")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
 
@@ -1274,19 +1276,19 @@ Partial Public Class EMR_AntenatalSummary
                                 If Not IsDBNull(drKey("AND_PELVICASESDATE")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Pelvic assesssment date</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("AND_PELVICASESDATE") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("AND_PELVICASESDATE")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DA_ANTENOTES")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Antenatal Notes</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>: " & drKey("DA_ANTENOTES") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>: " & HttpUtility.HtmlEncode(drKey("DA_ANTENOTES")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DA_GENETIC")) Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Genetic Counselling</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>: " & drKey("DA_GENETIC") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>: " & HttpUtility.HtmlEncode(drKey("DA_GENETIC")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                             End If
@@ -1314,7 +1316,7 @@ Partial Public Class EMR_AntenatalSummary
                             If Not IsDBNull(drKey("DT_DELIVERYTYPE")) AndAlso drKey("DT_DELIVERYTYPE") = "Y" Then bShowPhysical = True
                             If Not IsDBNull(drKey("DT_LABOURSUPP")) AndAlso drKey("DT_LABOURSUPP") = "Y" Then bShowPhysical = True
                             If Not IsDBNull(drKey("DT_EARLYDISCHARGE")) AndAlso drKey("DT_EARLYDISCHARGE") = "Y" Then bShowPhysical = True
-                            If Not IsDBNull(drKey("DT_CIRCUMREM")) AndAlso drKey("DT_CIRCUMREM") = "Y" Then bShowPhysical = True
+                            If Not IsDBNull(drKey("DT_CIRCUM")) AndAlso drKey("DT_CIRCUM") = "Y" Then bShowPhysical = True
                             If Not IsDBNull(drKey("DT_ROOM")) AndAlso drKey("DT_ROOM") = "Y" Then bShowPhysical = True
                             If Not IsDBNull(drKey("ANC_DTOTHER")) AndAlso drKey("ANC_DTOTHER") = "Y" Then bShowPhysical = True
                             If bShowPhysical = True Then
@@ -1326,151 +1328,151 @@ Partial Public Class EMR_AntenatalSummary
                                 If Not IsDBNull(drKey("DT_SMOKE")) AndAlso drKey("DT_SMOKE") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Smoking</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_SMOKEREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_SMOKEREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_ALCOHOL")) AndAlso drKey("DT_ALCOHOL") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Alcohol</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>:" & drKey("DT_ALCOHOLREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>:" & HttpUtility.HtmlEncode(drKey("DT_ALCOHOLREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_DRUG")) AndAlso drKey("DT_DRUG") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Drug use</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_DRUGREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_DRUGREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_WORKPLAN")) AndAlso drKey("DT_WORKPLAN") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Work plan</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_WORKPLANREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_WORKPLANREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_EXERCISE")) AndAlso drKey("DT_EXERCISE") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Exercise</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'> :" & drKey("DT_EXERCISEREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'> :" & HttpUtility.HtmlEncode(drKey("DT_EXERCISEREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_COITUS")) AndAlso drKey("DT_COITUS") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Coitus</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_COITUSREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_COITUSREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_REST")) AndAlso drKey("DT_REST") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Rest</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_RESTREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_RESTREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_TRAVEL")) AndAlso drKey("DT_TRAVEL") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Travel</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'> :" & drKey("DT_TRAVELREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'> :" & HttpUtility.HtmlEncode(drKey("DT_TRAVELREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_PREMATURE")) AndAlso drKey("DT_PREMATURE") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Premature labour</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'> :" & drKey("DT_PREMATUREREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'> :" & HttpUtility.HtmlEncode(drKey("DT_PREMATUREREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_PREGNANCY")) AndAlso drKey("DT_PREGNANCY") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Pregnancy Complications</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_PREGNANCYREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_PREGNANCYREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_PRENATAL")) AndAlso drKey("DT_PRENATAL") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Prenatal classes</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_PRENATALREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_PRENATALREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_DENTAL")) AndAlso drKey("DT_DENTAL") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Dental care</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_DENTALREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_DENTALREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("ANC_RSKJVD")) AndAlso drKey("ANC_RSKJVD") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Risk of IVD</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'> :" & drKey("ANC_RSKJVDREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'> :" & HttpUtility.HtmlEncode(drKey("ANC_RSKJVDREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_BREASTFEED")) AndAlso drKey("DT_BREASTFEED") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Breast feeding</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>:" & drKey("DT_BREASTFEEDREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>:" & HttpUtility.HtmlEncode(drKey("DT_BREASTFEEDREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_NUTRITION")) AndAlso drKey("DT_NUTRITION") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Nutrition</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_NUTRITIONREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_NUTRITIONREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_DIET")) AndAlso drKey("DT_DIET") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Diet</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'> :" & drKey("DT_DIETREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'> :" & HttpUtility.HtmlEncode(drKey("DT_DIETREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_BREASTCARE")) AndAlso drKey("DT_BREASTCARE") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Breast care</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_BREASTCAREREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_BREASTCAREREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_FMCOUNTS")) AndAlso drKey("DT_FMCOUNTS") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>FM Counts</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'> :" & drKey("DT_FMCOUNTSREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'> :" & HttpUtility.HtmlEncode(drKey("DT_FMCOUNTSREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_PAINRELIEF")) AndAlso drKey("DT_PAINRELIEF") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Pain relief</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_PAINRELIEFREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_PAINRELIEFREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_DELIVERYTYPE")) AndAlso drKey("DT_DELIVERYTYPE") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Delivery type</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'> :" & drKey("DT_DELIVERYTYPEREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'> :" & HttpUtility.HtmlEncode(drKey("DT_DELIVERYTYPEREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_LABOURSUPP")) AndAlso drKey("DT_LABOURSUPP") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Labour support</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_LABOURSUPPREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_LABOURSUPPREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_EARLYDISCHARGE")) AndAlso drKey("DT_EARLYDISCHARGE") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Early discharge</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_EARLYDISCHARGEREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_EARLYDISCHARGEREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
-                                If Not IsDBNull(drKey("DT_CIRCUMREM")) AndAlso drKey("DT_CIRCUMREM") = "Y" Then
+                                If Not IsDBNull(drKey("DT_CIRCUM")) AndAlso drKey("DT_CIRCUM") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Circumcision</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>:" & drKey("DT_CIRCUMREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>:" & HttpUtility.HtmlEncode(drKey("DT_CIRCUMREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("DT_ROOM")) AndAlso drKey("DT_ROOM") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Room -in</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3'>: " & drKey("DT_ROOMREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3'>: " & HttpUtility.HtmlEncode(drKey("DT_ROOMREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                                 If Not IsDBNull(drKey("ANC_DTOTHER")) AndAlso drKey("ANC_DTOTHER") = "Y" Then
                                     sbPageHTML.AppendLine("<tr>")
                                     sbPageHTML.AppendLine("<td>Others</td>")
-                                    sbPageHTML.AppendLine("<td colspan='3' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>:" & drKey("ANC_DTOTHERSREM") & "</td>")
+                                    sbPageHTML.AppendLine("<td colspan='3' style='word-wrap: break-word; text-overflow: ellipsis;white-space: pre-wrap;word-break: break-all;'>:" & HttpUtility.HtmlEncode(drKey("ANC_DTOTHERSREM")) & "</td>")
                                     sbPageHTML.AppendLine("</tr>")
                                 End If
                             End If

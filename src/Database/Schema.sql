@@ -26,7 +26,7 @@ create table antenatal_notes (
     and_pelvicasesdate text, and_phyexamdate text, ann_marital text, ann_menarch text,
     bg_code text, bowels text, da_antenotes text, da_assess text,
     da_genetic text, dt_alcohol text, dt_alcoholrem text, dt_breastcare text,
-    dt_breastcarerem text, dt_breastfeed text, dt_breastfeedrem text, dt_circumrem text,
+    dt_breastcarerem text, dt_breastfeed text, dt_breastfeedrem text, dt_circum text, dt_circumrem text,
     dt_coitus text, dt_coitusrem text, dt_deliverytype text, dt_deliverytyperem text,
     dt_dental text, dt_dentalrem text, dt_diet text, dt_dietrem text,
     dt_drug text, dt_drugrem text, dt_earlydischarge text, dt_earlydischargerem text,

@@ -15,8 +15,8 @@ Public Class DateWiseSearchTests
             Dim key As Integer = AddVisit(ptNo, doCode, daysAgo, Day(daysAgo), "lmp", Day(150), "edd", Day(-130), "gravida", 2, "para", 1,
                                           "anc_husname", "Husband" & daysAgo, "bg_code", bgCode, "anc_usg1", "Scan" & daysAgo,
                                           "anc_medicalhist", "Asthma" & daysAgo, "anc_review", "Review" & daysAgo)
-            Insert("antenatal_course", "opn_key", key, "ac_slno", 1, "ac_date", Text(Day(daysAgo)), "ac_weight", 60, "ac_comm", "Course" & daysAgo)
-            Insert("prev_pregnancies", "opn_key", key, "pp_year", 2020, "pp_gender", "F", "pp_deltype", "Delivery" & daysAgo)
+            Insert("antenatal_course", "opn_key", key, "ac_slno", 1, "ac_date", Text(Day(daysAgo)), "ac_weight", 60, "ac_comm", "Course" & daysAgo & " BP < 140/90 & no oedema")
+            Insert("prev_pregnancies", "opn_key", key, "pp_year", 2020, "pp_gender", "F", "pp_deltype", "Delivery" & daysAgo, "pp_comments", "Born at 36 weeks & < 2.5 kg")
             Insert("obstetric_remarks", "opn_key", key, "ord_date", Text(Day(daysAgo)), "orc_haemoglobin", "Hb" & daysAgo)
             Insert("op_consultations", "ip_no", daysAgo, "pt_no", ptNo, "do_code", doCode, "other_diagnosis", "Diagnosis" & daysAgo)
         Next
@@ -40,14 +40,14 @@ Public Class DateWiseSearchTests
 
     <Fact>
     Public Sub Summary_ShowsEachVisitInTheRange_LatestFirst()
-        AssertShowsTheVisitsInRange("N", "<h4>Diagnosis</h4>", "Diagnosis5", "Previous Pregnancies", "Delivery20", "Antenatal Courses", "Course5",
+        AssertShowsTheVisitsInRange("N", "<h4>Diagnosis</h4>", "Diagnosis5", "Previous Pregnancies", "Delivery20", "Born at 36 weeks &amp; &lt; 2.5 kg", "Antenatal Courses", "Course5",
                                     "Antenatal Notes", ": " & Text(Day(150)), "Gest.age(D)", "Liquor status", "Signature")
     End Sub
 
     <Fact>
     Public Sub Card_ShowsEachVisitInTheRange_LatestFirst()
         AssertShowsTheVisitsInRange("Y", "Husband5", "Husband20", "Blood Group</td>" & Environment.NewLine & "<td>: B+ve", "PAST OBSTETRIC HISTORY",
-                                    "Scan5", "PAST MEDICAL/SURGICAL HISTORY", "Asthma20", "Obstetrics Remarks", "Hb5", "Review20", "Antenatal Courses", "Course20")
+                                    "Scan5", "PAST MEDICAL/SURGICAL HISTORY", "Asthma20", "Obstetrics Remarks", "Hb5", "Review20", "Antenatal Courses", "Course20 BP &lt; 140/90 &amp; no oedema")
     End Sub
 
     <Fact>
