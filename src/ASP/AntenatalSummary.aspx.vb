@@ -86,19 +86,15 @@ Namespace ASP
             control.ID = "topbar"
             CType(control, IAttributeAccessor).SetAttribute("class", "LeftRedBox")
             CType(control, IAttributeAccessor).SetAttribute("style", "margin-top: -4px; position: relative;" & vbCrLf & "            background-color: rgb(88, 88, 88);")
-            Dim dateSpan, docCaptionSpan, doctorSpan As HtmlGenericControl
             Dim parser As IParserAccessor = control
             ' The literal slices below are contiguous spans of one string resource. 0+1052 gives
             ' the next offset, 1052; then 1052+1056=2108, 2108+259=2367 and 2367+904=3271.
             ' Changing any length shifts every later offset.
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            <div id=""divTopBarList"" style=""float: left; cursor: pointer; white-space: nowrap;"">" & vbCrLf & "                <span id=""capDate"" style=""color: #E0E0E0; font-weight: normal;"">Date :</span>"))
-            dateSpan = __BuildControlspnDate()
-            parser.AddParsedSubObject(dateSpan)
+            parser.AddParsedSubObject(__BuildControlspnDate())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                "))
-            docCaptionSpan = __BuildControlspnDocCaption()
-            parser.AddParsedSubObject(docCaptionSpan)
-            doctorSpan = __BuildControlspnDoctor()
-            parser.AddParsedSubObject(doctorSpan)
+            parser.AddParsedSubObject(__BuildControlspnDocCaption())
+            parser.AddParsedSubObject(__BuildControlspnDoctor())
             parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(0, 1052, True))
             Return control
         End Function
@@ -228,54 +224,36 @@ Namespace ASP
             divPeriod = control
             control.ID = "divPeriod"
             CType(control, IAttributeAccessor).SetAttribute("style", "height: 30px; box-shadow: 1px 1px 1px 0px #d6d2d2;" & vbCrLf & "            padding: 7px; font-size: 15px; box-sizing: border-box;")
-            Dim summaryOnLabel As HtmlGenericControl
-            Dim mhcodeHidden, printRightsHidden, statusHidden, visitSlnoHidden As HtmlInputHidden
-            Dim fromLabel, summaryToLabel, toLabel As HtmlGenericControl
-            Dim fromText, toText As HtmlInputText
-            Dim treatmentFDateHidden, treatmentTDateHidden, opnKeyHidden As HtmlInputHidden
             Dim parser As IParserAccessor = control
             ' Children are added in markup order. The date labels, inputs and hidden fields render
             ' in exactly this sequence.
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            <label style=""vertical-align: super;"">" & vbCrLf & "                <label id=""lblCapSearch"">" & vbCrLf & "                    Datewise Search</label>"))
-            summaryOnLabel = __BuildControllblsummaryon()
-            parser.AddParsedSubObject(summaryOnLabel)
+            parser.AddParsedSubObject(__BuildControllblsummaryon())
             parser.AddParsedSubObject(New LiteralControl("&nbsp;"))
-            fromLabel = __BuildControllblFrom()
-            parser.AddParsedSubObject(fromLabel)
+            parser.AddParsedSubObject(__BuildControllblFrom())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                &nbsp;"))
-            summaryToLabel = __BuildControllblsummaryTo()
-            parser.AddParsedSubObject(summaryToLabel)
+            parser.AddParsedSubObject(__BuildControllblsummaryTo())
             parser.AddParsedSubObject(New LiteralControl("&nbsp;"))
-            toLabel = __BuildControllblTo()
-            parser.AddParsedSubObject(toLabel)
+            parser.AddParsedSubObject(__BuildControllblTo())
             ' The offset is 1052, which is where the top bar's final slice (0, 1052) ends.
             parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(1052, 1056, True))
-            fromText = __BuildControltxtFrom()
-            parser.AddParsedSubObject(fromText)
+            parser.AddParsedSubObject(__BuildControltxtFrom())
             parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(2108, 259, True))
-            toText = __BuildControltxtTo()
-            parser.AddParsedSubObject(toText)
+            parser.AddParsedSubObject(__BuildControltxtTo())
             parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(2367, 904, True))
-            treatmentFDateHidden = __BuildControlhidTreatmentFDate()
-            parser.AddParsedSubObject(treatmentFDateHidden)
+            parser.AddParsedSubObject(__BuildControlhidTreatmentFDate())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            "))
-            treatmentTDateHidden = __BuildControlhidTreatmentTDate()
-            parser.AddParsedSubObject(treatmentTDateHidden)
+            parser.AddParsedSubObject(__BuildControlhidTreatmentTDate())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            "))
-            opnKeyHidden = __BuildControlhidOpnKey()
-            parser.AddParsedSubObject(opnKeyHidden)
+            parser.AddParsedSubObject(__BuildControlhidOpnKey())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            "))
-            mhcodeHidden = __BuildControlhidmhcode()
-            parser.AddParsedSubObject(mhcodeHidden)
+            parser.AddParsedSubObject(__BuildControlhidmhcode())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            "))
-            printRightsHidden = __BuildControlhdnPrintRights()
-            parser.AddParsedSubObject(printRightsHidden)
+            parser.AddParsedSubObject(__BuildControlhdnPrintRights())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            "))
-            statusHidden = __BuildControlhidStatus()
-            parser.AddParsedSubObject(statusHidden)
+            parser.AddParsedSubObject(__BuildControlhidStatus())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            "))
-            visitSlnoHidden = __BuildControlhidVisitSlno()
-            parser.AddParsedSubObject(visitSlnoHidden)
+            parser.AddParsedSubObject(__BuildControlhidVisitSlno())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "        "))
             Return control
         End Function
@@ -320,19 +298,12 @@ Namespace ASP
         Private Sub __BuildControlTree(ByVal __ctrl As emr_antenatalsummary_aspx)
             ' Culture is set before any control is built.
             InitializeCulture()
-            Dim topBarControl As HtmlGenericControl = __BuildControltopbar()
-            Dim periodControl, visitDatesControl, allergyControl As HtmlGenericControl
-            Dim docSelEnableHidden As HtmlInputHidden
             Dim parser As IParserAccessor = __ctrl
-            parser.AddParsedSubObject(topBarControl)
-            periodControl = __BuildControldivPeriod()
-            parser.AddParsedSubObject(periodControl)
-            visitDatesControl = __BuildControldivViewVisitDates()
-            parser.AddParsedSubObject(visitDatesControl)
-            allergyControl = __BuildControldivAllergy()
-            parser.AddParsedSubObject(allergyControl)
-            docSelEnableHidden = __BuildControlhdnDocSelEnable()
-            parser.AddParsedSubObject(docSelEnableHidden)
+            parser.AddParsedSubObject(__BuildControltopbar())
+            parser.AddParsedSubObject(__BuildControldivPeriod())
+            parser.AddParsedSubObject(__BuildControldivViewVisitDates())
+            parser.AddParsedSubObject(__BuildControldivAllergy())
+            parser.AddParsedSubObject(__BuildControlhdnDocSelEnable())
             ' With a render delegate, the page output comes only from __Render__control1. Children
             ' appear only where that method renders them.
             __ctrl.SetRenderMethodDelegate(New RenderMethod(AddressOf __Render__control1))
